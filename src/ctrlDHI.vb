@@ -468,7 +468,7 @@ Public Class ctrlDHI
             tGraphic.DrawLine(Me.vSolidPen_Grid, New Point(CInt(tXO - tX), CInt(tY - 0.5 * Me.vDrawingUnite.Height)) + Me.mMainPicBmpShift, New Point(CInt(tXO - tX), 0) + Me.mMainPicBmpShift)
         Next i
         MyBase.DrawDoubleString(tGraphic, New Point(CInt(tXO), CInt(tY)) + Me.mMainPicBmpShift, ctrlVirtualCtrl_Candela.ctrlVirtualCtrl_Candela.DrawingStringAlign.Center_Top, 0, 1, Me.vFont, 0.6, 3, "")
-        tGraphic.DrawLine(Me.vSolidPen_Grid, New Point(CInt(tXO), CInt(tY - Me.vDrawingUnite.Height)) + Me.mMainPicBmpShift, New Point(CInt(tX), 0) + Me.mMainPicBmpShift)
+        tGraphic.DrawLine(Me.vSolidPen_Grid, New Point(CInt(tXO), CInt(tY - Me.vDrawingUnite.Height)) + Me.mMainPicBmpShift, New Point(CInt(tXO), 0) + Me.mMainPicBmpShift)
     End Sub
     Private Sub DrawChart_ValueLabel(ByVal tGraphic As Graphics, ByVal tTickValue_V As Generic.List(Of Double))
         '' Draw Phi_0/Phi_90 Label
@@ -904,10 +904,10 @@ Public Class ctrlDHI
         Return New Generic.List(Of String) From _
         {"Direct Horizontal Illuminance", _
          "Data generated at " & DateTime.Now.ToShortTimeString & ", " & DateTime.Now.ToShortDateString, _
-         Format(Me._pResult_ThetaDeg_0, "Φ(0°) = 0.00%°"), _
-         Format(Me._pResult_ThetaDeg_90, "Φ(90°) = 0.00%°"), _
-         Format(Me._pResult_ThetaDeg_180, "Φ(180°) = 0.00%°"), _
-         Format(Me._pResult_ThetaDeg_270, "Φ(270°) = 0.00%°")}
+         Format(Me._pResult_ThetaDeg_0, "Φ(\0°) = 0.00°"), _
+         Format(Me._pResult_ThetaDeg_90, "Φ(9\0°) = 0.00°"), _
+         Format(Me._pResult_ThetaDeg_180, "Φ(18\0°) = 0.00°"), _
+         Format(Me._pResult_ThetaDeg_270, "Φ(27\0°) = 0.00°")}
     End Function
     Protected Overrides Sub RefreshMouseMoveString(ByVal tMouseLoc As Point)
         Try
