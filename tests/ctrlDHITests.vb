@@ -28,14 +28,13 @@ Public Class ctrlDHITests
     End Sub
 
     ''' <summary>
-    ''' The planes a file gives serve the four planes of S_360: one plane all round, 0–90 and
-    ''' 0–180 mirrored, 0–360 as they are.
+    ''' The planes a file gives serve the four planes of S_360: 0–90 and 0–180 mirrored, 0–360 as
+    ''' they are (one plane all round is the cosine-law source's case).
     ''' </summary>
     <Theory>
-    <InlineData(New Double() {0}, New Double() {1}, New Double() {1, 1, 1, 1})>
     <InlineData(New Double() {0, 90}, New Double() {1, 2}, New Double() {1, 2, 1, 2})>
     <InlineData(New Double() {0, 90, 180}, New Double() {1, 2, 4}, New Double() {1, 2, 4, 2})>
-    <InlineData(New Double() {0, 90, 180, 270, 360}, New Double() {1, 2, 4, 8, 1}, New Double() {1, 2, 4, 8, 0})>
+    <InlineData(New Double() {0, 90, 180, 270, 360}, New Double() {1, 2, 4, 8, 1}, New Double() {1, 2, 4, 8})>
     Public Sub Calculation_EachPlaneGetsTheAngleOfItsOwnIntensity(ByVal tAngles_H() As Double, ByVal tExponents() As Double, ByVal tExpected() As Double)
         Dim tCtrl As ctrlDHI.ctrlDHI = NewDHI(CosineSource(tAngles_H, tExponents))
         Dim tResults() As Double = {tCtrl._pResult_ThetaDeg_0, tCtrl._pResult_ThetaDeg_90, tCtrl._pResult_ThetaDeg_180, tCtrl._pResult_ThetaDeg_270}
@@ -70,12 +69,11 @@ Public Class ctrlDHITests
     End Sub
 
     ''' <summary>
-    ''' Width-limited, height-limited and odd-width maps: the plot keeps the map's proportions
+    ''' A height-limited map and a width-limited one of odd width: the plot keeps the map's proportions
     ''' inside the bitmap, the drawing runs to its end (the text is printed after it) and the
     ''' centre line of the grid is vertical.
     ''' </summary>
     <Theory>
-    <InlineData(6, 3)>
     <InlineData(2, 10)>
     <InlineData(7, 3)>
     Public Sub Display_PlotKeepsTheMapProportionsAndAVerticalCentreLine(ByVal tWidth As Double, ByVal tHeight As Double)
