@@ -88,8 +88,8 @@ Public MustInherit Class ctrlVirtualCtrl_Candela
 
     ''' <summary>
     ''' Draws the value with tDigits decimals and the unit. From 10^tExpOrder up the value is
-    ''' drawn as mantissa ×10 with the order as an exponent, in a font tExpFontScale times
-    ''' smaller and raised.
+    ''' drawn as mantissa ×10 with the order as a raised exponent, in tExpFontScale times the
+    ''' font's size.
     ''' </summary>
     Protected Sub DrawDoubleString(ByVal tGraphic As Graphics, ByVal tPt As Point, ByVal tAlign As DrawingStringAlign, ByVal tValue As Double, ByVal tDigits As Integer, ByVal tFont As Font, ByVal tExpFontScale As Double, ByVal tExpOrder As Integer, ByVal tUnit As String)
         Dim tExp As struExp
