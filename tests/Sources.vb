@@ -47,12 +47,11 @@ Module Sources
     End Function
 
     ''' <summary>
-    ''' The angle at which I0·cos^n θ falls to tRatio of its value on the axis, in illuminance on
-    ''' the plane (cos^(n+3)) or at one distance (cos^(n+2)).
+    ''' The angle at which the projected lux of I0·cos^n θ, I0·cos^(n+3) θ on the plane, falls to
+    ''' tRatio of its value on the axis.
     ''' </summary>
-    Public Function HalfAngleDeg(ByVal tExponent As Double, ByVal tRatio As Double, ByVal tProjected As Boolean) As Double
-        Dim tPower As Double = tExponent + If(tProjected, 3, 2)
-        Return Math.Acos(tRatio ^ (1 / tPower)) * 180 / Math.PI
+    Public Function HalfAngleDeg(ByVal tExponent As Double, ByVal tRatio As Double) As Double
+        Return Math.Acos(tRatio ^ (1 / (tExponent + 3))) * 180 / Math.PI
     End Function
 
     ''' <summary>

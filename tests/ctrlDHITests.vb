@@ -40,7 +40,7 @@ Public Class ctrlDHITests
         Dim tResults() As Double = {tCtrl._pResult_ThetaDeg_0, tCtrl._pResult_ThetaDeg_90, tCtrl._pResult_ThetaDeg_180, tCtrl._pResult_ThetaDeg_270}
 
         For i As Integer = 0 To 3
-            Dim tDeg As Double = HalfAngleDeg(tExpected(i), 0.5, True)
+            Dim tDeg As Double = HalfAngleDeg(tExpected(i), 0.5)
             Assert.InRange(tResults(i), tDeg - 0.2, tDeg + 0.2)
         Next i
     End Sub

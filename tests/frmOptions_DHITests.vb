@@ -109,7 +109,7 @@ Public Class frmOptions_DHITests
         Assert.Equal(0.3, tCtrl._pTargetRatio)
         Assert.Equal(8, tCtrl._pWidth_H_meter)
         Assert.Equal("1,10,25,50,100,200", tCtrl._pTargetLux)
-        Dim tDeg As Double = HalfAngleDeg(1, 0.3, True)
+        Dim tDeg As Double = HalfAngleDeg(1, 0.3)
         Assert.InRange(tCtrl._pResult_ThetaDeg_0, tDeg - 0.2, tDeg + 0.2)
         Assert.StartsWith("Φ(0°) = " & tCtrl._pResult_ThetaDeg_0.ToString("0.00", Globalization.CultureInfo.InvariantCulture), tCtrl.vText2Show(2))
     End Sub
