@@ -146,6 +146,7 @@ Public Class ctrlDHI
             ' without the original detail.
             Try
                 Dim tStr() As String = value.Split(CChar(","))
+                If value = "" Then tStr = New String() {}
                 ReDim Me.mTargetLux(UBound(tStr))
 
                 For i As Integer = 0 To UBound(tStr)

@@ -128,6 +128,7 @@ Public Class frmOptions_DHI
     ''' </summary>
     Private Sub SetTargetValueListView(ByVal tString As String)
         Dim strs As String() = tString.Split(",")
+        If tString = "" Then strs = New String() {}
 
         Dim tList As List(Of Double) = New List(Of Double)
         For i As Integer = 0 To UBound(strs)

@@ -71,24 +71,39 @@ Public Class frmOptions_DHITests
 
     <Fact>
     Public Sub TargetLuxListAddsOnceInOrderAndModifiesAndDeletesTheSelectedRow()
-        RunOptions(NewDHI(CosineSource({0}, {1}), Sub(c) c._pTargetLux = "50"), Sub(tForm)
-                                                                                    For Each tLux As String In {"300", "100", "300"}
-                                                                                        Find(Of TextBox)(tForm, "tbLuxValue").Text = tLux
-                                                                                        Find(Of Button)(tForm, "btnAdd").PerformClick()
-                                                                                    Next
-                                                                                    Assert.Equal({"50", "100", "300"}, ListedLux(tForm))
+        Dim tCtrl As ctrlDHI.ctrlDHI = NewDHI(CosineSource({0}, {1}), Sub(c) c._pTargetLux = "50")
+        RunOptions(tCtrl, Sub(tForm)
+                              For Each tLux As String In {"300", "100", "300"}
+                                  Find(Of TextBox)(tForm, "tbLuxValue").Text = tLux
+                                  Find(Of Button)(tForm, "btnAdd").PerformClick()
+                              Next
+                              Assert.Equal({"50", "100", "300"}, ListedLux(tForm))
 
-                                                                                    Find(Of ListView)(tForm, "lvTargetLux").Items(1).Selected = True
-                                                                                    Assert.Equal("100", Find(Of TextBox)(tForm, "tbLuxValue").Text)
-                                                                                    Find(Of TextBox)(tForm, "tbLuxValue").Text = "400"
-                                                                                    Find(Of Button)(tForm, "btnModify").PerformClick()
-                                                                                    Assert.Equal({"50", "300", "400"}, ListedLux(tForm))
+                              Find(Of ListView)(tForm, "lvTargetLux").Items(1).Selected = True
+                              Assert.Equal("100", Find(Of TextBox)(tForm, "tbLuxValue").Text)
+                              Find(Of TextBox)(tForm, "tbLuxValue").Text = "400"
+                              Find(Of Button)(tForm, "btnModify").PerformClick()
+                              Assert.Equal({"50", "300", "400"}, ListedLux(tForm))
 
-                                                                                    Find(Of ListView)(tForm, "lvTargetLux").Items(0).Selected = True
-                                                                                    Find(Of Button)(tForm, "btnDel").PerformClick()
-                                                                                    Assert.Equal({"300", "400"}, ListedLux(tForm))
-                                                                                    Find(Of Button)(tForm, "btnCancel").PerformClick()
-                                                                                End Sub)
+                              Find(Of ListView)(tForm, "lvTargetLux").Items(0).Selected = True
+                              Find(Of Button)(tForm, "btnDel").PerformClick()
+                              Assert.Equal({"300", "400"}, ListedLux(tForm))
+
+                              ' Deleting the last rows leaves no target lux, which Apply hands on and the
+                              ' dialog shows again as an empty list.
+                              For Each tRow As String In {"300", "400"}
+                                  Find(Of ListView)(tForm, "lvTargetLux").Items(0).Selected = True
+                                  Find(Of Button)(tForm, "btnDel").PerformClick()
+                              Next
+                              Find(Of Button)(tForm, "btnApply").PerformClick()
+                          End Sub)
+
+        Assert.Equal("", tCtrl._pTargetLux)
+        RunOptions(tCtrl, Sub(tForm)
+                              Assert.Empty(ListedLux(tForm))
+                              Assert.Equal("3", Find(Of TextBox)(tForm, "tbHeight").Text)
+                              Find(Of Button)(tForm, "btnCancel").PerformClick()
+                          End Sub)
     End Sub
 
     <Fact>
