@@ -394,7 +394,8 @@ Public Class ctrlDHI
                 tPtList.Add(tPt)
             Next j
 
-            tGraphic.DrawLines(tPen, tPtList.ToArray)
+            ' A contour that leaves the plot on its first row has no point of its own to draw.
+            If tPtList.Count > 1 Then tGraphic.DrawLines(tPen, tPtList.ToArray)
         Next i
 
         tGraphic.Clip = tOldClip

@@ -69,12 +69,14 @@ Public Class ctrlDHITests
     End Sub
 
     ''' <summary>
-    ''' A height-limited map and a width-limited one of odd width: the plot keeps the map's proportions
-    ''' inside the bitmap, the drawing runs to its end (the text is printed after it) and the
-    ''' centre line of the grid is vertical.
+    ''' A height-limited map, a narrow one whose contours leave the plot on its first row, and a
+    ''' width-limited one of odd width: the plot keeps the map's proportions inside the bitmap, the
+    ''' drawing runs to its end (the text is printed after it) and the centre line of the grid is
+    ''' vertical.
     ''' </summary>
     <Theory>
     <InlineData(2, 10)>
+    <InlineData(1, 3)>
     <InlineData(7, 3)>
     Public Sub Display_PlotKeepsTheMapProportionsAndAVerticalCentreLine(ByVal tWidth As Double, ByVal tHeight As Double)
         Dim tCtrl As ctrlDHI.ctrlDHI = NewDHI(CosineSource({0}, {1}), Sub(c)
