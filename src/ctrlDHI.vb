@@ -147,11 +147,12 @@ Public Class ctrlDHI
             Try
                 Dim tStr() As String = value.Split(CChar(","))
                 If value = "" Then tStr = New String() {}
-                ReDim Me.mTargetLux(UBound(tStr))
+                Dim tTargetLux(UBound(tStr)) As Double
 
                 For i As Integer = 0 To UBound(tStr)
-                    Me.mTargetLux(i) = Util.Convert._CDbl(tStr(i))
+                    tTargetLux(i) = Util.Convert._CDbl(tStr(i))
                 Next i
+                Me.mTargetLux = tTargetLux
             Catch ex As Exception
                 Throw New Exception("Incorrect Value Input")
             End Try
@@ -206,14 +207,15 @@ Public Class ctrlDHI
         Dim tTickList_H As Generic.List(Of Double) = Nothing
         Dim tTickList_V As Generic.List(Of Double) = Nothing
 
-        tG.FillRectangle(New SolidBrush(Color.FromArgb(150, 150, 150)), Me.mMainPicBmpShift.X, Me.mMainPicBmpShift.Y, Me.mMainPicBmpSize.Width, Me.mMainPicBmpSize.Height)
+        Dim tBgBrush As New SolidBrush(Color.FromArgb(150, 150, 150))
+        tG.FillRectangle(tBgBrush, Me.mMainPicBmpShift.X, Me.mMainPicBmpShift.Y, Me.mMainPicBmpSize.Width, Me.mMainPicBmpSize.Height)
 
         '' Draw Triangle and Line
         Me.DrawChart_Path(tG)
 
         ' Horizontal ticks cover only half the span, since they are mirrored about the centre.
         Me.DrawChart_GenTick(tG, tTickList_H, Me.mWidth_H_meter / 2, Me.mMainPicBmpSize.Width / 2, AddressOf Me.GetHorizontalTickListWidth)
-        Me.DrawChart_GenTick(tG, tTickList_V, Me.mWidth_V_meter, Me.mMainPicBmpSize.Width / 2, AddressOf Me.GetVerticalTickListHeight)
+        Me.DrawChart_GenTick(tG, tTickList_V, Me.mWidth_V_meter, Me.mMainPicBmpSize.Height, AddressOf Me.GetVerticalTickListHeight)
 
         '' Draw Grid
         Me.DrawChart_Grid(tG, tTickList_H, tTickList_V)
@@ -226,6 +228,9 @@ Public Class ctrlDHI
 
         '' Draw Border
         Me.DrawChart_Border(tG)
+
+        tBgBrush.Dispose()
+        tG.Dispose()
     End Sub
     Private Sub GetDrawingElementSizeShift()
         ' Fits the plot inside the bitmap while keeping the H:V ratio of the metre spans. Example:
@@ -535,7 +540,7 @@ Public Class ctrlDHI
         Dim tStr As String
 
         tStr = Util.Convert._CStr(Me._pResult_ThetaDeg_0, 1) & "°"
-        tLen = tGraphic.MeasureString(tStr, Me.vFont).Width
+        tLen = tGraphic.MeasureString(tStr, Me.vBigFont).Width
         Me.DrawString(tGraphic, New Point(tX, tY), DrawingStringAlign.Left_Middle, tStr, Me.vBigFont, tBrush)
 
         tX = CInt(tX + (tLen + Me.vDrawingUnite.Width))
@@ -543,7 +548,7 @@ Public Class ctrlDHI
             tBrush.Color = Me.mColor_Phi_90
 
             tStr = Util.Convert._CStr(Me._pResult_ThetaDeg_90, 1) & "°"
-            tLen = tGraphic.MeasureString(tStr, Me.vFont).Width
+            tLen = tGraphic.MeasureString(tStr, Me.vBigFont).Width
             Me.DrawString(tGraphic, New Point(tX, tY), DrawingStringAlign.Left_Middle, tStr, Me.vBigFont, tBrush)
             tX = CInt(tX + (tLen + Me.vDrawingUnite.Width))
         End If
@@ -551,7 +556,7 @@ Public Class ctrlDHI
         If Me.mSymmetryType = enumSymmetryType.Type.S_360 Then
             tBrush.Color = Me.mColor_Phi_180
             tStr = Util.Convert._CStr(Me._pResult_ThetaDeg_180, 1) & "°"
-            tLen = tGraphic.MeasureString(tStr, Me.vFont).Width
+            tLen = tGraphic.MeasureString(tStr, Me.vBigFont).Width
             Me.DrawString(tGraphic, New Point(tX, tY), DrawingStringAlign.Left_Middle, tStr, Me.vBigFont, tBrush)
             tX = CInt(tX + (tLen + Me.vDrawingUnite.Width))
 
