@@ -46,14 +46,14 @@ Public Class ctrlDHI
     Private mColor_Phi_270 As Color = Color.RoyalBlue
 
     Private mMainPicCanvasSize As Size
-    Private mMainPicCanvastShift As Point
+    Private mMainPicCanvasShift As Point
     Private mMainPicBmpSize As Size
     Private mMainPicBmpShift As Point
 
     Private mLeftBorderWidth As Integer = 1
     Private mRightBorderWidth As Integer = 4
     Private mHeaderHeight As Integer = 2
-    Private mBottomHegith As Integer = 3
+    Private mBottomHeight As Integer = 3
 
     Private Delegate Function dGetDoubleStringListSizeFun(ByVal tDoubleStringList As Generic.List(Of Double)) As Double
 
@@ -242,14 +242,14 @@ Public Class ctrlDHI
 
         ' If that height plus the header and bottom bands fits, width is the limit. Otherwise the
         ' height is fixed and the width is derived from it.
-        If CInt(tHeight + Me.vDrawingUnite.Height * (Me.mHeaderHeight + Me.mBottomHegith)) <= Me.vBitmap2Show.Height Then
+        If CInt(tHeight + Me.vDrawingUnite.Height * (Me.mHeaderHeight + Me.mBottomHeight)) <= Me.vBitmap2Show.Height Then
             '' Width fit width of main picture
             Me.mMainPicCanvasSize.Width = Me.vBitmap2Show.Width
-            Me.mMainPicCanvasSize.Height = CInt(tHeight + Me.vDrawingUnite.Height * (Me.mHeaderHeight + Me.mBottomHegith))
+            Me.mMainPicCanvasSize.Height = CInt(tHeight + Me.vDrawingUnite.Height * (Me.mHeaderHeight + Me.mBottomHeight))
 
             Me.mMainPicBmpSize = New Size(tWidth, tHeight)
         Else
-            tHeight = CInt(Me.vBitmap2Show.Height - Me.vDrawingUnite.Height * (Me.mHeaderHeight + Me.mBottomHegith))
+            tHeight = CInt(Me.vBitmap2Show.Height - Me.vDrawingUnite.Height * (Me.mHeaderHeight + Me.mBottomHeight))
             tWidth = CInt(tHeight / Me.mWidth_V_meter * Me.mWidth_H_meter)
 
             '' Height fit height of main picture
@@ -261,10 +261,10 @@ Public Class ctrlDHI
 
         ' Centres the canvas in the bitmap; the plot starts after the left border and the header
         ' bands.
-        Me.mMainPicCanvastShift.X = CInt((Me.vBitmap2Show.Width - Me.mMainPicCanvasSize.Width) / 2)
-        Me.mMainPicCanvastShift.Y = CInt((Me.vBitmap2Show.Height - Me.mMainPicCanvasSize.Height) / 2)
-        Me.mMainPicBmpShift.X = CInt(Me.mMainPicCanvastShift.X + Me.mLeftBorderWidth * Me.vDrawingUnite.Width)
-        Me.mMainPicBmpShift.Y = CInt(Me.mMainPicCanvastShift.Y + Me.mHeaderHeight * Me.vDrawingUnite.Height)
+        Me.mMainPicCanvasShift.X = CInt((Me.vBitmap2Show.Width - Me.mMainPicCanvasSize.Width) / 2)
+        Me.mMainPicCanvasShift.Y = CInt((Me.vBitmap2Show.Height - Me.mMainPicCanvasSize.Height) / 2)
+        Me.mMainPicBmpShift.X = CInt(Me.mMainPicCanvasShift.X + Me.mLeftBorderWidth * Me.vDrawingUnite.Width)
+        Me.mMainPicBmpShift.Y = CInt(Me.mMainPicCanvasShift.Y + Me.mHeaderHeight * Me.vDrawingUnite.Height)
 
         ' Forces an odd plot width so one pixel column sits at the centre. (Width - 1) / 2 is then
         ' a whole number, used as H = 0 throughout. This runs after the canvas size is set, so the
@@ -300,7 +300,7 @@ Public Class ctrlDHI
         For i As Integer = 0 To tUsedRadList.Count - 1
             ' Colours are taken from the end of the list, so the narrowest cone is always white.
             ' With four angles the fills are grey 200, 220, 240 and 255; with one angle only 255.
-            Me.DrawTileDegTriangle(tGraphic, tUsedRadList(i), tValueColor(i + (4 - tUsedRadList.Count)))
+            Me.DrawTiltDegTriangle(tGraphic, tUsedRadList(i), tValueColor(i + (4 - tUsedRadList.Count)))
         Next i
 
         '' Draw Line
@@ -351,7 +351,7 @@ Public Class ctrlDHI
 
         tGraphic.Clip = tOldClip
     End Sub
-    Private Sub DrawTileDegTriangle(ByVal tGraphic As Graphics, ByVal tRad As Double, ByVal tColor As Color)
+    Private Sub DrawTiltDegTriangle(ByVal tGraphic As Graphics, ByVal tRad As Double, ByVal tColor As Color)
         Dim tOldClip As Region = tGraphic.Clip
         tGraphic.Clip = New Region(New Rectangle(Me.mMainPicBmpShift, Me.mMainPicBmpSize))
 
@@ -567,13 +567,13 @@ Public Class ctrlDHI
 
         '' Draw Unite and method
         tX = Me.mMainPicBmpShift.X + Me.mMainPicBmpSize.Width
-        tY = CInt(Me.mMainPicCanvastShift.Y + Me.vDrawingUnite.Height)
+        tY = CInt(Me.mMainPicCanvasShift.Y + Me.vDrawingUnite.Height)
         tStr = "Unite : lm - m"
         tBrush.Color = Color.Black
         Me.DrawString(tGraphic, New Point(tX, tY), DrawingStringAlign.Right_Middle, tStr, Me.vBigFont, tBrush)
 
         tX = Me.mMainPicBmpShift.X
-        tY = CInt(Me.mMainPicCanvastShift.Y + Me.vDrawingUnite.Height)
+        tY = CInt(Me.mMainPicCanvasShift.Y + Me.vDrawingUnite.Height)
         tStr = "Half Width " & Util.Convert._CStr(Me.mTargetRatio * 100, 1) & "% Maximum "
         If Me._pIsProjectedLux = True Then tStr = tStr & "(projected)"
         tBrush.Color = Color.Black
@@ -614,8 +614,8 @@ Public Class ctrlDHI
     Private Sub DrawChart_Border(ByVal tGraphic As Graphics)
         ' The frame starts at the canvas top, so it encloses the header band as well as the plot,
         ' and it stops above the bottom band.
-        Dim tPt1 As New Point(Me.mMainPicBmpShift.X, Me.mMainPicCanvastShift.Y)
-        Dim tHeight As Integer = CInt(Me.mMainPicCanvasSize.Height - Me.mBottomHegith * Me.vDrawingUnite.Height)
+        Dim tPt1 As New Point(Me.mMainPicBmpShift.X, Me.mMainPicCanvasShift.Y)
+        Dim tHeight As Integer = CInt(Me.mMainPicCanvasSize.Height - Me.mBottomHeight * Me.vDrawingUnite.Height)
 
         tGraphic.DrawLine(Me.vSolidPen_Border, tPt1, New Point(Me.mMainPicBmpSize.Width, 0) + tPt1)
         tGraphic.DrawLine(Me.vSolidPen_Border, tPt1, New Point(0, tHeight) + tPt1)
