@@ -692,7 +692,7 @@ Public Class ctrlDHI
         '' Generate Table
         Dim tThetaRad As Double
         Dim tPhiRad As Double
-        Dim tR As Double = 0.0#
+        Dim tDistanceSquared As Double = 0.0#
 
         For i As Integer = 0 To UBound(Me.mAxis_H)
             For j As Integer = 0 To UBound(Me.mAxis_V)
@@ -706,9 +706,8 @@ Public Class ctrlDHI
                 End If
 
                 If Me.mIsProjectedLux = False Then
-                    ' This is the squared distance, not the distance, so dividing the intensity by
-                    ' it gives I/d². Only the non-projected branch uses it.
-                    tR = (Me.mAxis_H(i) ^ 2 + (Me.mAxis_V(j)) ^ 2)
+                    ' Dividing the intensity by it gives I/d². Only the non-projected branch uses it.
+                    tDistanceSquared = (Me.mAxis_H(i) ^ 2 + (Me.mAxis_V(j)) ^ 2)
                 End If
 
                 If Me.mSymmetryType = enumSymmetryType.Type.S_360 Then
@@ -725,11 +724,11 @@ Public Class ctrlDHI
 
                         tPhiRad = 3 / 2 * System.Math.PI
                         Me.mDataArray_DHI_Phi_270(i, j) = tSrc.GetIntensity_Rad(tThetaRad, tPhiRad)
-                        Me.mDataArray_DHI_Phi_270(i, j) = Me.mDataArray_DHI_Phi_270(i, j) / tR
+                        Me.mDataArray_DHI_Phi_270(i, j) = Me.mDataArray_DHI_Phi_270(i, j) / tDistanceSquared
 
                         tPhiRad = 1 * System.Math.PI
                         Me.mDataArray_DHI_Phi_180(i, j) = tSrc.GetIntensity_Rad(tThetaRad, tPhiRad)
-                        Me.mDataArray_DHI_Phi_180(i, j) = Me.mDataArray_DHI_Phi_180(i, j) / tR
+                        Me.mDataArray_DHI_Phi_180(i, j) = Me.mDataArray_DHI_Phi_180(i, j) / tDistanceSquared
                     End If
                 End If
 
@@ -741,7 +740,7 @@ Public Class ctrlDHI
                         Me.mDataArray_DHI_Phi_90(i, j) = tSrc.GetProjectedLux(Me.mAxis_V(j), tThetaRad, tPhiRad)
                     Else
                         Me.mDataArray_DHI_Phi_90(i, j) = tSrc.GetIntensity_Rad(tThetaRad, tPhiRad)
-                        Me.mDataArray_DHI_Phi_90(i, j) = Me.mDataArray_DHI_Phi_90(i, j) / tR
+                        Me.mDataArray_DHI_Phi_90(i, j) = Me.mDataArray_DHI_Phi_90(i, j) / tDistanceSquared
 
                     End If
                 End If
@@ -755,7 +754,7 @@ Public Class ctrlDHI
                     Me.mDataArray_DHI_Phi_0(i, j) = tSrc.GetProjectedLux(Me.mAxis_V(j), tThetaRad, tPhiRad)
                 Else
                     Me.mDataArray_DHI_Phi_0(i, j) = tSrc.GetIntensity_Rad(tThetaRad, tPhiRad)
-                    Me.mDataArray_DHI_Phi_0(i, j) = Me.mDataArray_DHI_Phi_0(i, j) / tR
+                    Me.mDataArray_DHI_Phi_0(i, j) = Me.mDataArray_DHI_Phi_0(i, j) / tDistanceSquared
 
                 End If
             Next j
@@ -794,9 +793,9 @@ Public Class ctrlDHI
 
         For i As Integer = 0 To tSliceNum - 1
             tThetaRad = tThetaRadStepSize * i
-            ' Holds the squared cosine. At 1 m below the luminaire the distance is 1/cos θ, so
-            ' I·cos²θ equals the I/d² used in the table.
-            Dim tCos As Double = Math.Cos(tThetaRad) ^ 2
+            ' At 1 m below the luminaire the distance is 1/cos θ, so I·cos²θ equals the I/d² used
+            ' in the table.
+            Dim tCosSquared As Double = Math.Cos(tThetaRad) ^ 2
 
             If Me.mIsProjectedLux = True Then
                 ' Samples at 1 m. In the non-projected case the ratio to the θ = 0 value does not
@@ -804,7 +803,7 @@ Public Class ctrlDHI
                 tLuxArray(i) = tSrc.GetProjectedLux(1, tThetaRad, tPhiRad)
             Else
                 tLuxArray(i) = tSrc.GetIntensity_Rad(tThetaRad, tPhiRad)
-                tLuxArray(i) = tLuxArray(i) * tCos
+                tLuxArray(i) = tLuxArray(i) * tCosSquared
             End If
 
             tThetaRadArray(i) = tThetaRad
