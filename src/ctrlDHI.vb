@@ -145,7 +145,7 @@ Public Class ctrlDHI
             ' Any exception while splitting or converting is rethrown with a generic message,
             ' without the original detail.
             Try
-                Dim tStr() As String = value.Split(CChar(","))
+                Dim tStr() As String = value.Split(","c)
                 If value = "" Then tStr = New String() {}
                 Dim tTargetLux(UBound(tStr)) As Double
 
@@ -197,9 +197,9 @@ Public Class ctrlDHI
     ''' order.
     ''' </summary>
     Private Sub DrawBgBmp(ByRef tBMP As Bitmap)
-        tBMP = New Bitmap(CInt(Me.ClientSize.Width), CInt(Me.ClientSize.Height))
+        tBMP = New Bitmap(Me.ClientSize.Width, Me.ClientSize.Height)
 
-        Dim tG As Graphics = Graphics.FromImage(CType(tBMP, Image))
+        Dim tG As Graphics = Graphics.FromImage(tBMP)
         tG.Clear(Color.White)
 
         Me.GetDrawingElementSizeShift()
@@ -236,25 +236,25 @@ Public Class ctrlDHI
         ' Fits the plot inside the bitmap while keeping the H:V ratio of the metre spans. Example:
         ' a 600 px bitmap with a 10 px drawing unit leaves 600 - 10 × 5 = 550 px, and 6 m by 3 m
         ' then gives a 275 px height.
-        Dim tWidth As Integer = CInt(Me.vBitmap2Show.Width - Me.vDrawingUnite.Width * (Me.mLeftBorderWidth + Me.mRightBorderWidth))
+        Dim tWidth As Integer = Me.vBitmap2Show.Width - Me.vDrawingUnite.Width * (Me.mLeftBorderWidth + Me.mRightBorderWidth)
 
         Dim tHeight As Integer = CInt(tWidth / Me.mWidth_H_meter * Me.mWidth_V_meter)
 
         ' If that height plus the header and bottom bands fits, width is the limit. Otherwise the
         ' height is fixed and the width is derived from it.
-        If CInt(tHeight + Me.vDrawingUnite.Height * (Me.mHeaderHeight + Me.mBottomHeight)) <= Me.vBitmap2Show.Height Then
+        If tHeight + Me.vDrawingUnite.Height * (Me.mHeaderHeight + Me.mBottomHeight) <= Me.vBitmap2Show.Height Then
             '' Width fit width of main picture
             Me.mMainPicCanvasSize.Width = Me.vBitmap2Show.Width
-            Me.mMainPicCanvasSize.Height = CInt(tHeight + Me.vDrawingUnite.Height * (Me.mHeaderHeight + Me.mBottomHeight))
+            Me.mMainPicCanvasSize.Height = tHeight + Me.vDrawingUnite.Height * (Me.mHeaderHeight + Me.mBottomHeight)
 
             Me.mMainPicBmpSize = New Size(tWidth, tHeight)
         Else
-            tHeight = CInt(Me.vBitmap2Show.Height - Me.vDrawingUnite.Height * (Me.mHeaderHeight + Me.mBottomHeight))
+            tHeight = Me.vBitmap2Show.Height - Me.vDrawingUnite.Height * (Me.mHeaderHeight + Me.mBottomHeight)
             tWidth = CInt(tHeight / Me.mWidth_V_meter * Me.mWidth_H_meter)
 
             '' Height fit height of main picture
             Me.mMainPicCanvasSize.Height = Me.vBitmap2Show.Height
-            Me.mMainPicCanvasSize.Width = CInt(tWidth + Me.vDrawingUnite.Width * (Me.mLeftBorderWidth + Me.mRightBorderWidth))
+            Me.mMainPicCanvasSize.Width = tWidth + Me.vDrawingUnite.Width * (Me.mLeftBorderWidth + Me.mRightBorderWidth)
 
             Me.mMainPicBmpSize = New Size(tWidth, tHeight)
         End If
@@ -263,8 +263,8 @@ Public Class ctrlDHI
         ' bands.
         Me.mMainPicCanvasShift.X = CInt((Me.vBitmap2Show.Width - Me.mMainPicCanvasSize.Width) / 2)
         Me.mMainPicCanvasShift.Y = CInt((Me.vBitmap2Show.Height - Me.mMainPicCanvasSize.Height) / 2)
-        Me.mMainPicBmpShift.X = CInt(Me.mMainPicCanvasShift.X + Me.mLeftBorderWidth * Me.vDrawingUnite.Width)
-        Me.mMainPicBmpShift.Y = CInt(Me.mMainPicCanvasShift.Y + Me.mHeaderHeight * Me.vDrawingUnite.Height)
+        Me.mMainPicBmpShift.X = Me.mMainPicCanvasShift.X + Me.mLeftBorderWidth * Me.vDrawingUnite.Width
+        Me.mMainPicBmpShift.Y = Me.mMainPicCanvasShift.Y + Me.mHeaderHeight * Me.vDrawingUnite.Height
 
         ' Forces an odd plot width so one pixel column sits at the centre. (Width - 1) / 2 is then
         ' a whole number, used as H = 0 throughout. This runs after the canvas size is set, so the
@@ -273,10 +273,10 @@ Public Class ctrlDHI
     End Sub
     Private Sub DrawChart_Path(ByVal tGraphic As Graphics)
         '' Init Values
-        Dim tValueColor() As Color = New Color() {Color.FromArgb(CInt(200), CInt(200), CInt(200)), _
-                                                  Color.FromArgb(CInt(220), CInt(220), CInt(220)), _
-                                                  Color.FromArgb(CInt(240), CInt(240), CInt(240)), _
-                                                  Color.FromArgb(CInt(255), CInt(255), CInt(255))}
+        Dim tValueColor() As Color = New Color() {Color.FromArgb(200, 200, 200), _
+                                                  Color.FromArgb(220, 220, 220), _
+                                                  Color.FromArgb(240, 240, 240), _
+                                                  Color.FromArgb(255, 255, 255)}
 
         '' Draw Triangle
         Dim tUsedRadList As New List(Of Double)
@@ -474,8 +474,8 @@ Public Class ctrlDHI
             tGraphic.DrawLine(Me.vSolidPen_Grid, New Point(CInt(tXO + tX), CInt(tY - 0.5 * Me.vDrawingUnite.Height)) + Me.mMainPicBmpShift, New Point(CInt(tXO + tX), 0) + Me.mMainPicBmpShift)
             tGraphic.DrawLine(Me.vSolidPen_Grid, New Point(CInt(tXO - tX), CInt(tY - 0.5 * Me.vDrawingUnite.Height)) + Me.mMainPicBmpShift, New Point(CInt(tXO - tX), 0) + Me.mMainPicBmpShift)
         Next i
-        MyBase.DrawDoubleString(tGraphic, New Point(CInt(tXO), CInt(tY)) + Me.mMainPicBmpShift, ctrlVirtualCtrl_Candela.ctrlVirtualCtrl_Candela.DrawingStringAlign.Center_Top, 0, 1, Me.vFont, 0.6, 3, "")
-        tGraphic.DrawLine(Me.vSolidPen_Grid, New Point(CInt(tXO), CInt(tY - Me.vDrawingUnite.Height)) + Me.mMainPicBmpShift, New Point(CInt(tXO), 0) + Me.mMainPicBmpShift)
+        MyBase.DrawDoubleString(tGraphic, New Point(tXO, CInt(tY)) + Me.mMainPicBmpShift, ctrlVirtualCtrl_Candela.ctrlVirtualCtrl_Candela.DrawingStringAlign.Center_Top, 0, 1, Me.vFont, 0.6, 3, "")
+        tGraphic.DrawLine(Me.vSolidPen_Grid, New Point(tXO, CInt(tY - Me.vDrawingUnite.Height)) + Me.mMainPicBmpShift, New Point(tXO, 0) + Me.mMainPicBmpShift)
     End Sub
     Private Sub DrawChart_ValueLabel(ByVal tGraphic As Graphics, ByVal tTickValue_V As Generic.List(Of Double))
         '' Draw Phi_0/Phi_90 Label
@@ -528,7 +528,7 @@ Public Class ctrlDHI
 
         For i As Integer = 0 To tTargetLuxList.Count - 1
             Me.DrawString(tGraphic, New Point(tX, tY), DrawingStringAlign.Right_Middle, Util.Convert._CStr(tTargetLuxList(i), 1) & "lux", Me.vFont, Brushes.Black)
-            tY = CInt(tY + Me.vDrawingUnite.Height)
+            tY = tY + Me.vDrawingUnite.Height
         Next i
 
         '' Draw result degree
@@ -567,13 +567,13 @@ Public Class ctrlDHI
 
         '' Draw Unite and method
         tX = Me.mMainPicBmpShift.X + Me.mMainPicBmpSize.Width
-        tY = CInt(Me.mMainPicCanvasShift.Y + Me.vDrawingUnite.Height)
+        tY = Me.mMainPicCanvasShift.Y + Me.vDrawingUnite.Height
         tStr = "Unite : lm - m"
         tBrush.Color = Color.Black
         Me.DrawString(tGraphic, New Point(tX, tY), DrawingStringAlign.Right_Middle, tStr, Me.vBigFont, tBrush)
 
         tX = Me.mMainPicBmpShift.X
-        tY = CInt(Me.mMainPicCanvasShift.Y + Me.vDrawingUnite.Height)
+        tY = Me.mMainPicCanvasShift.Y + Me.vDrawingUnite.Height
         tStr = "Half Width " & Util.Convert._CStr(Me.mTargetRatio * 100, 1) & "% Maximum "
         If Me._pIsProjectedLux = True Then tStr = tStr & "(projected)"
         tBrush.Color = Color.Black
@@ -615,7 +615,7 @@ Public Class ctrlDHI
         ' The frame starts at the canvas top, so it encloses the header band as well as the plot,
         ' and it stops above the bottom band.
         Dim tPt1 As New Point(Me.mMainPicBmpShift.X, Me.mMainPicCanvasShift.Y)
-        Dim tHeight As Integer = CInt(Me.mMainPicCanvasSize.Height - Me.mBottomHeight * Me.vDrawingUnite.Height)
+        Dim tHeight As Integer = Me.mMainPicCanvasSize.Height - Me.mBottomHeight * Me.vDrawingUnite.Height
 
         tGraphic.DrawLine(Me.vSolidPen_Border, tPt1, New Point(Me.mMainPicBmpSize.Width, 0) + tPt1)
         tGraphic.DrawLine(Me.vSolidPen_Border, tPt1, New Point(0, tHeight) + tPt1)
@@ -930,7 +930,7 @@ Public Class ctrlDHI
             ' table. Because the table has one cell per plot pixel, pixel offsets serve directly
             ' as indices.
             Dim tX As Integer = CInt(Math.Abs(tMouseLoc.X - Me.mMainPicBmpShift.X - ((Me.mMainPicBmpSize.Width - 1) / 2)))
-            Dim tY As Integer = CInt(tMouseLoc.Y - Me.mMainPicBmpShift.Y)
+            Dim tY As Integer = tMouseLoc.Y - Me.mMainPicBmpShift.Y
 
             Dim tDeg As Double = ctrlVirtualCtrl_Candela.ctrlVirtualCtrl_Candela.Rad2Deg(Math.Atan(tX / tY))
             MyBase.vMouseMoveString = "θ:" & Util.Convert._CStr(tDeg, 1) & "° "
