@@ -300,7 +300,7 @@ Public Class ctrlDHI
         For i As Integer = 0 To tUsedRadList.Count - 1
             ' Colours are taken from the end of the list, so the narrowest cone is always white.
             ' With four angles the fills are grey 200, 220, 240 and 255; with one angle only 255.
-            Me.DrawTiltDegTriangle(tGraphic, tUsedRadList(i), tValueColor(i + (4 - tUsedRadList.Count)))
+            Me.DrawTiltDegTriangle(tGraphic, tUsedRadList(i), tValueColor(i + (tValueColor.Length - tUsedRadList.Count)))
         Next i
 
         '' Draw Line
