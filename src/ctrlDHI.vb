@@ -389,14 +389,8 @@ Public Class ctrlDHI
             Dim tPtList As New List(Of Point)
             tPtList.Add(tPt1)
 
-            Dim tPointH As Double
-            Dim tPointV As Double
-
             For j As Integer = 0 To tPathHList(i).Count - 1
-                tPointH = tPathHList(i)(j).X
-                tPointV = tPathHList(i)(j).Y
-                Dim tPt As Point = Me.ConvertHV2Point(tPointH, tPointV)
-                tPtList.Add(tPt)
+                tPtList.Add(Me.ConvertHV2Point(tPathHList(i)(j).X, tPathHList(i)(j).Y))
             Next j
 
             ' A contour that leaves the plot on its first row has no point of its own to draw.
